@@ -367,7 +367,7 @@ namespace Commandes.DataClasses.StoredProcedures
 			System.Data.SqlClient.SqlConnection SqlConnection=null;
 			System.Data.SqlClient.SqlCommand SqlCommand=null;
 			bool Ret = false;
-			System.Xml.XmlTextReader XmlTextReader = null;
+			System.Xml.XmlReader XmlTextReader = null;
 			XML = "";
 
 			try
@@ -384,9 +384,8 @@ namespace Commandes.DataClasses.StoredProcedures
 					return false;
 
 				Parameters.errorSource = ErrorSourceEnum.Err4_QueryExecution;
-				// The cast assumes that SqlClient returns an XmlTextReader. Any other reader type
-				// throws InvalidCastException, which is reported as Err6.
-				XmlTextReader = (System.Xml.XmlTextReader) SqlCommand.ExecuteXmlReader();
+				// Read through XmlReader, since SqlClient need not return an XmlTextReader.
+				XmlTextReader = SqlCommand.ExecuteXmlReader();
 
 				if(XmlTextReader!=null)
 				{
