@@ -160,7 +160,7 @@ class Session
 		var Ack = new MemoryStream();
 		Ack.WriteByte(1);
 		Ack.Write(new byte[] { 0x74, 0x00, 0x00, 0x04 });
-		Ack.Write(Text("Microsoft SQL Server"));
+		Ack.Write(Text("SQL Server stand-in"));
 		Ack.Write(new byte[] { 16, 0, 0, 0 });
 		Answer.WriteByte(0xAD);
 		Answer.Write(BitConverter.GetBytes((ushort)Ack.Length));
