@@ -16,7 +16,7 @@ using MySqlConnector;
 
 static class Program
 {
-	static string Setting(string Name, string Default) => Environment.GetEnvironmentVariable(Name) ?? Default;
+	internal static string Setting(string Name, string Default) => Environment.GetEnvironmentVariable(Name) ?? Default;
 
 	static void Main()
 	{
@@ -137,9 +137,9 @@ class Session
 		}
 		var Builder = new MySqlConnectionStringBuilder
 		{
-			Server = Environment.GetEnvironmentVariable("MARIADB_SERVER") ?? "/run/mysqld/mysqld.sock",
-			UserID = Integrated ? Environment.GetEnvironmentVariable("SSPI_ACCOUNT") ?? "integrated" : User,
-			Password = Integrated ? Environment.GetEnvironmentVariable("SSPI_PASSWORD") ?? "integrated" : Encoding.Unicode.GetString(Password),
+			Server = Program.Setting("MARIADB_SERVER", "/run/mysqld/mysqld.sock"),
+			UserID = Integrated ? Program.Setting("SSPI_ACCOUNT", "integrated") : User,
+			Password = Integrated ? Program.Setting("SSPI_PASSWORD", "integrated") : Encoding.Unicode.GetString(Password),
 			Database = Database,
 			GuidFormat = MySqlGuidFormat.LittleEndianBinary16,
 			AllowUserVariables = true,
