@@ -1,9 +1,11 @@
 // Stand-in for SQL Server, which cannot run here: a small TDS 7.4 listener that opens a MariaDB
 // session for each login (through MySqlConnector) and hands each stored-procedure call (RPC) to
 // the MariaDB procedure of the same name. It knows only what the data classes send: PRELOGIN
-// without encryption, LOGIN7 (SQL login, or Integrated Security whose token is not checked) and
-// RPC calls by name. Settings (environment): TDS_HOST (127.0.0.1), TDS_PORT (1433), MARIADB_SERVER
-// (MariaDB's socket file), SSPI_ACCOUNT and SSPI_PASSWORD (the MariaDB account of integrated logins).
+// without encryption, LOGIN7 (SQL login, or Integrated Security whose token is not checked), RPC
+// calls by name, and the transaction manager requests of BeginTransaction, Commit and Rollback,
+// served by a transaction on the login's MariaDB session that its calls then run in. Settings
+// (environment): TDS_HOST (127.0.0.1), TDS_PORT (1433), MARIADB_SERVER (MariaDB's socket file),
+// SSPI_ACCOUNT and SSPI_PASSWORD (the MariaDB account of integrated logins).
 using System;
 using System.Collections.Generic;
 using System.Data;
@@ -37,6 +39,7 @@ class Session
 	static readonly byte[] Collation = { 0x09, 0x04, 0xD0, 0x00, 0x34 };
 	readonly Stream Stream;
 	MySqlConnection Connection;
+	MySqlTransaction Transaction;
 
 	public Session(Stream Stream) { this.Stream = Stream; }
 
@@ -52,6 +55,7 @@ class Session
 				else if (Type == 0x10) { if (!Login(Message)) break; }
 				else if (Type == 0x03) Send(Rpc(Message));
 				else if (Type == 0x06) Send(Done(0xFD, 0x20, 0));
+				else if (Type == 0x0E) Send(TransactionRequest(Message));
 				else Send(Error(0, "Only stored procedure calls are served.", "", Done(0xFD, 0x02, 0)));
 			}
 		}
@@ -202,7 +206,7 @@ class Session
 		var Answer = new MemoryStream();
 		try
 		{
-			using var Command = new MySqlCommand(Procedure, Connection) { CommandType = CommandType.StoredProcedure };
+			using var Command = new MySqlCommand(Procedure, Connection, Transaction) { CommandType = CommandType.StoredProcedure };
 			foreach (var Parameter in Parameters)
 			{
 				Parameter.Sent = Command.Parameters.AddWithValue(Parameter.Name, Parameter.Value ?? DBNull.Value);
@@ -252,6 +256,35 @@ class Session
 		{
 			return Error(50000 + e.Number, e.Message, Procedure, Done(0xFE, 0x02, 0));
 		}
+		return Answer.ToArray();
+	}
+
+	// TM_BEGIN_XACT (5), with its isolation level, TM_COMMIT_XACT (7) and TM_ROLLBACK_XACT (8), after
+	// ALL_HEADERS; the answer is ENVCHANGE 8 with the new transaction's descriptor, or 9 / 10 with
+	// the ended one's, then DONE.
+	static readonly IsolationLevel[] IsolationLevels = { IsolationLevel.Unspecified, IsolationLevel.ReadUncommitted, IsolationLevel.ReadCommitted, IsolationLevel.RepeatableRead, IsolationLevel.Serializable, IsolationLevel.Snapshot };
+	long TransactionId;
+
+	byte[] TransactionRequest(byte[] Message)
+	{
+		int At = BitConverter.ToInt32(Message, 0);
+		ushort Request = BitConverter.ToUInt16(Message, At);
+		var Descriptor = Prefixed(BitConverter.GetBytes(Request == 5 ? ++TransactionId : TransactionId));
+		try
+		{
+			if (Request == 5) Transaction = Connection.BeginTransaction(IsolationLevels[Message[At + 2]]);
+			else if (Request == 7) Transaction.Commit();
+			else if (Request == 8) Transaction.Rollback();
+			else return Error(0, "Only begin, commit and rollback transaction requests are served.", "", Done(0xFD, 0x02, 0));
+		}
+		catch (MySqlException e)
+		{
+			return Error(50000 + e.Number, e.Message, "", Done(0xFD, 0x02, 0));
+		}
+		if (Request != 5) { Transaction.Dispose(); Transaction = null; }
+		var Answer = new MemoryStream();
+		Answer.Write(Request == 5 ? EnvChange(8, Descriptor, new byte[] { 0 }) : EnvChange((byte)(Request + 2), new byte[] { 0 }, Descriptor));
+		Answer.Write(Done(0xFD, 0, 0));
 		return Answer.ToArray();
 	}
 

@@ -91,6 +91,26 @@ public class DataClassesTests
 	}
 
 	[Fact]
+	public void AnInsertOnTheCallersTransactionStaysOnlyWhenCommitted()
+	{
+		using (SqlConnection Caller = new SqlConnection(Connection))
+		{
+			Caller.Open();
+			foreach (bool Commit in new[] { false, true })
+			{
+				SqlTransaction Transaction = Caller.BeginTransaction();
+				P.spI_tVente Parameters = new P.spI_tVente();
+				Parameters.SqlConnection = Caller;
+				Parameters.SqlTransaction = Transaction;
+				Parameters._Ven_StrNomClient = "Dupont";
+				Assert.True(new S.spI_tVente().Execute(ref Parameters));
+				if (Commit) Transaction.Commit(); else Transaction.Rollback();
+				Assert.Equal(Commit, Read((Guid)Parameters._Ven_GuidID) != null);
+			}
+		}
+	}
+
+	[Fact]
 	public void SalesComeBackAsXmlTextAndAsXmlReader()
 	{
 		Guid Id = Insert("Dupont & fils", new DateTime(2002, 3, 14));
