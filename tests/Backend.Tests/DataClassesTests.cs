@@ -155,6 +155,39 @@ public class DataClassesTests
 		}
 	}
 
+	[Fact]
+	public void AReaderOverloadGivesItsOwnConnectionBackWhenTheReaderClosesOrTheCallFails()
+	{
+		// One connection in the pool: a call that kept the last one waits in vain.
+		string Alone = Connection + ";Max Pool Size=1;Connect Timeout=3";
+		Guid Id = Insert("Dupont", new DateTime(2002, 3, 14));
+		for (int Call = 0; Call < 2; Call++)
+		{
+			P.spS_tVente Parameters = new P.spS_tVente();
+			Parameters.ConnectionString = Alone;
+			Parameters._Ven_GuidID = Id.ToByteArray();
+			P.spS_tVente_Display Display = new P.spS_tVente_Display();
+			Display.ConnectionString = Alone;
+			Display._Ven_GuidID = Id.ToByteArray();
+			SqlDataReader Reader;
+			XmlReader Xml;
+			Assert.True(new S.spS_tVente().Execute(ref Parameters, out Reader));
+			Reader.Close();
+			Assert.True(new S.spS_tVente_Display().Execute(ref Display, out Reader));
+			Reader.Close();
+			Assert.True(new S.spS_tVente().Execute(ref Parameters, out Xml));
+			Xml.Close();
+
+			// A Guid where the procedures take its bytes: the execution fails.
+			Parameters._Ven_GuidID = Id;
+			Display._Ven_GuidID = Id;
+			Assert.False(new S.spS_tVente().Execute(ref Parameters, out Reader));
+			Assert.False(new S.spS_tVente_Display().Execute(ref Display, out Reader));
+			Assert.False(new S.spS_tVente().Execute(ref Parameters, out Xml));
+			Assert.Equal(ErrorSourceEnum.Err6_Other, Parameters.ErrorSource);
+		}
+	}
+
 	static P.spS_xObtenirProchaineCommande NextOrder()
 	{
 		P.spS_xObtenirProchaineCommande Parameters = new P.spS_xObtenirProchaineCommande();

@@ -28,8 +28,7 @@ namespace Commandes.DataClasses.Parameters
 		internal ErrorSourceEnum errorSource = ErrorSourceEnum.Err0_NoError;
 		private string connectionString; 
 		/// <summary>
-		/// This transaction is copied onto every command. While it is set, the Execute methods
-		/// never close a connection they opened.
+		/// This transaction is copied onto every command.
 		/// </summary>
 		private System.Data.SqlClient.SqlTransaction sqlTransaction = null;
 		/// <summary>

@@ -198,8 +198,8 @@ public class spX_xCalculComplique : System.IDisposable
 		{
 			/* 清除命令对象。 */
 			if (SqlCommand != null) SqlCommand.Dispose();
-			/* 如果不是挂起模式且连接处于打开状态则关闭连接。 */
-			if (Parameters.SqlTransaction == null && SqlConnection != null && SqlConnection.State == System.Data.ConnectionState.Open) SqlConnection.Close();
+			/* 如果连接是这里打开的且处于打开状态则关闭连接。 */
+			if (SqlConnection != null && SqlConnection.State == System.Data.ConnectionState.Open) SqlConnection.Close();
 			/* 成功时清除错误源。 */
 			if (returnValue) Parameters.errorSource = Commandes.DataClasses.ErrorSourceEnum.Err0_NoError;
 		}
@@ -478,8 +478,8 @@ public class spX_xRebuildIndexes : System.IDisposable
 		{
 			/* 清除命令对象。 */
 			if (SqlCommand != null) SqlCommand.Dispose();
-			/* 如果不是挂起模式且连接处于打开状态则关闭连接。 */
-			if (Parameters.SqlTransaction == null && SqlConnection != null && SqlConnection.State == System.Data.ConnectionState.Open) SqlConnection.Close();
+			/* 如果连接是这里打开的且处于打开状态则关闭连接。 */
+			if (SqlConnection != null && SqlConnection.State == System.Data.ConnectionState.Open) SqlConnection.Close();
 			/* 成功时清除错误源。 */
 			if (returnValue) Parameters.errorSource = Commandes.DataClasses.ErrorSourceEnum.Err0_NoError;
 		}

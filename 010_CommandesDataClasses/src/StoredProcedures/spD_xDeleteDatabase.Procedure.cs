@@ -243,9 +243,8 @@ namespace Commandes.DataClasses.StoredProcedures
       finally
       {
         if (SqlCommand != null) SqlCommand.Dispose();
-        // Only a connection opened by this call is closed, and only without a transaction, since
-        // closing ends a pending one.
-        if ((Parameters.SqlTransaction == null) && (SqlConnection != null))
+        // Only a connection opened by this call is closed; a caller's transaction is never on it.
+        if (SqlConnection != null)
           if (SqlConnection.State == ConnectionState.Open)
             SqlConnection.Close();
         // Cleared only on success, so a failure still shows the step reached.

@@ -335,9 +335,8 @@ namespace Commandes.DataClasses.StoredProcedures
       finally
       {
         if (SqlCommand != null) SqlCommand.Dispose();
-        // Only a connection opened by this call is closed, and only when no transaction is set,
-        // since closing would end a pending transaction.
-        if ((Parameters.SqlTransaction == null) && (SqlConnection != null))
+        // Only a connection opened by this call is closed; a caller's transaction is never on it.
+        if (SqlConnection != null)
           if (SqlConnection.State == ConnectionState.Open)
             SqlConnection.Close();
         // Reset only on success, so a failure anywhere above leaves the step it reached visible

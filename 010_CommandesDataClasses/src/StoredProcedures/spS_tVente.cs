@@ -236,10 +236,9 @@ namespace Commandes.DataClasses.StoredProcedures
 					return false;
 		
 				Parameters.errorSource = ErrorSourceEnum.Err4_QueryExecution;
-				// The reader holds its connection open. This method never closes a connection it
-				// opened, so the caller must close the reader, and the connection with it, when
-				// done.
-				SqlDataReader = SqlCommand.ExecuteReader();
+				// The reader holds its connection open. A connection opened here closes with the
+				// reader, so the caller must close the reader when done.
+				SqlDataReader = SqlCommand.ExecuteReader(SqlConnection!=null ? CommandBehavior.CloseConnection : CommandBehavior.Default);
 
 				// The return value cannot be read while the reader is open, so reading
 				// _RETURN_VALUE on this instance throws from now on.
@@ -262,6 +261,9 @@ namespace Commandes.DataClasses.StoredProcedures
 			{
 				// Disposing the command does not close the reader that is already open.
 				if(SqlCommand!=null) SqlCommand.Dispose();
+
+				// Without a reader, nothing else closes a connection opened here.
+				if(Ret==false && SqlConnection!=null) SqlConnection.Close();
 								
 				// Reached on early returns too; in that case Ret is false and the failing step's
 				// errorSource stays in place.
@@ -340,9 +342,8 @@ namespace Commandes.DataClasses.StoredProcedures
 			{
 				if(SqlCommand!=null) SqlCommand.Dispose();
 								
-				// Closes only a connection this method opened, and only when no transaction is
-				// set. A connection opened here with a transaction set is left open.
-				if(Parameters.SqlTransaction==null && SqlConnection!=null && SqlConnection.State==ConnectionState.Open) SqlConnection.Close();
+				// Closes only a connection this method opened.
+				if(SqlConnection!=null && SqlConnection.State==ConnectionState.Open) SqlConnection.Close();
 
 				if(Ret == true)
 					Parameters.errorSource = ErrorSourceEnum.Err0_NoError;
@@ -399,10 +400,10 @@ namespace Commandes.DataClasses.StoredProcedures
 				
 					XML = Sb.ToString();
 					Sb = null;
+					XmlTextReader.Close();
 				}
 
-				// The reader has been read to its end at this point, so the return value is
-				// available.
+				// The reader has been closed at this point, so the return value is available.
 				Parameters.errorSource = ErrorSourceEnum.Err5_ParametersRetrieval;
 				Ret = RetrieveParameters(ref Parameters,ref SqlCommand);
 			}
@@ -425,7 +426,7 @@ namespace Commandes.DataClasses.StoredProcedures
 
 				if(SqlCommand!=null) SqlCommand.Dispose();
 
-				if(Parameters.SqlTransaction==null && SqlConnection!=null && SqlConnection.State==ConnectionState.Open) SqlConnection.Close();
+				if(SqlConnection!=null && SqlConnection.State==ConnectionState.Open) SqlConnection.Close();
 
 				if(Ret == true)
 					Parameters.errorSource = ErrorSourceEnum.Err0_NoError;
@@ -467,8 +468,9 @@ namespace Commandes.DataClasses.StoredProcedures
 
 				Parameters.errorSource = ErrorSourceEnum.Err4_QueryExecution;
 				// Like the SqlDataReader overload, this one leaves the connection open for the
-				// reader, and the caller must close it.
+				// reader, and the caller must close the reader, which closes a connection opened here.
 				XmlReader = SqlCommand.ExecuteXmlReader();
+				if(SqlConnection!=null) XmlReader = new ConnectionXmlReader(XmlReader, SqlConnection);
 
 				Parameters.SetReturnValueAvailable(false);
 			}
@@ -486,6 +488,8 @@ namespace Commandes.DataClasses.StoredProcedures
 			finally
 			{
 				if(SqlCommand!=null) SqlCommand.Dispose();
+
+				if(Ret==false && SqlConnection!=null) SqlConnection.Close();
 								
 				if(Ret == true)
 					Parameters.errorSource = ErrorSourceEnum.Err0_NoError;

@@ -208,7 +208,7 @@ namespace Commandes.DataClasses.StoredProcedures
 				Parameters.errorSource = ErrorSourceEnum.Err4_QueryExecution;
 				// The connection stays open for the reader, and the caller must close it by
 				// closing the reader.
-				SqlDataReader = SqlCommand.ExecuteReader();
+				SqlDataReader = SqlCommand.ExecuteReader(SqlConnection!=null ? CommandBehavior.CloseConnection : CommandBehavior.Default);
 
 				Parameters.SetReturnValueAvailable(false);
 			}
@@ -228,6 +228,8 @@ namespace Commandes.DataClasses.StoredProcedures
 			finally
 			{
 				if(SqlCommand!=null) SqlCommand.Dispose();
+
+				if(Ret==false && SqlConnection!=null) SqlConnection.Close();
 								
 				if(Ret == true)
 					Parameters.errorSource = ErrorSourceEnum.Err0_NoError;
@@ -295,8 +297,8 @@ namespace Commandes.DataClasses.StoredProcedures
 			{
 				if(SqlCommand!=null) SqlCommand.Dispose();
 								
-				// Only a connection opened here is closed, and only when no transaction is set.
-				if(Parameters.SqlTransaction==null && SqlConnection!=null && SqlConnection.State==ConnectionState.Open) SqlConnection.Close();
+				// Only a connection opened here is closed.
+				if(SqlConnection!=null && SqlConnection.State==ConnectionState.Open) SqlConnection.Close();
 
 				if(Ret == true)
 					Parameters.errorSource = ErrorSourceEnum.Err0_NoError;

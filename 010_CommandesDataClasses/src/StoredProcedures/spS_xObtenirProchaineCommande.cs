@@ -241,10 +241,9 @@ namespace Commandes.DataClasses.StoredProcedures
 			{
 				//CleanUp
 				if (SqlCommand!=null)SqlCommand.Dispose();
-				// Only a connection opened here is closed, and only when there is no caller
-				// transaction. A caller connection is never closed because SqlConnection is null
-				// in that case.
-				if ((Parameters.SqlTransaction==null) && (SqlConnection!=null) && (SqlConnection.State==ConnectionState.Open))SqlConnection.Close();
+				// Only a connection opened here is closed. A caller connection is never closed
+				// because SqlConnection is null in that case.
+				if ((SqlConnection!=null) && (SqlConnection.State==ConnectionState.Open))SqlConnection.Close();
 				// Success clears the step marker so that a stale error source is not left after a
 				// good call.
 				if (result)

@@ -236,9 +236,8 @@ namespace Commandes.DataClasses.StoredProcedures
 			{
 				//CleanUp
 				if (SqlCommand!=null)SqlCommand.Dispose();
-				// Only a connection opened here is closed, and only when there is no caller
-				// transaction.
-				if ((Parameters.SqlTransaction==null) && (SqlConnection!=null) && (SqlConnection.State==ConnectionState.Open))SqlConnection.Close();
+				// Only a connection opened here is closed.
+				if ((SqlConnection!=null) && (SqlConnection.State==ConnectionState.Open))SqlConnection.Close();
 				if (result)
 					Parameters.errorSource=ErrorSourceEnum.Err0_NoError;
 			}

@@ -168,8 +168,8 @@ namespace Commandes.DataClasses.StoredProcedures
 			{
 				//CleanUp
 				if (SqlCommand!=null)SqlCommand.Dispose();
-				// Only a connection opened here, with no caller transaction, is closed.
-				if ((Parameters.SqlTransaction==null) && (SqlConnection!=null) && (SqlConnection.State==ConnectionState.Open))SqlConnection.Close();
+				// Only a connection opened here is closed.
+				if ((SqlConnection!=null) && (SqlConnection.State==ConnectionState.Open))SqlConnection.Close();
 				if (result)
 					Parameters.errorSource=ErrorSourceEnum.Err0_NoError;
 			}
