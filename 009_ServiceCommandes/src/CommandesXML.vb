@@ -50,13 +50,14 @@ Public Class CommandesXML
 
     ''' <summary>
     ''' System.Timers.Timer raises Elapsed on a thread-pool thread, so a Travail call lasting over
-    ''' 500 ms can overlap the next one.
+    ''' 500 ms would overlap the next one: Travail holds MonTimer's lock while it works.
     ''' </summary>
     Dim MonTimer As New System.Timers.Timer
     Dim ConnectionString As String
 
     ''' <summary>
-    ''' Polls twice a second; AutoReset keeps the timer firing until OnStop clears it.
+    ''' Polls twice a second; AutoReset keeps the timer firing until OnStop stops it. The login
+    ''' is the service's Account and Password settings (ServiceCommandes.exe.config).
     ''' </summary>
     Protected Overrides Sub OnStart(ByVal args() As String)
 
@@ -64,24 +65,30 @@ Public Class CommandesXML
         AddHandler MonTimer.Elapsed, AddressOf Travail
         MonTimer.AutoReset = True
         MonTimer.Enabled = True
-        ConnectionString = Commandes.DataClasses.Information.BuildConnectionString("localhost", "Commandes", "account", "password")
+        ConnectionString = Commandes.DataClasses.Information.BuildConnectionString("localhost", "Commandes", System.Configuration.ConfigurationManager.AppSettings("Account"), System.Configuration.ConfigurationManager.AppSettings("Password"))
     End Sub
 
     Private Sub Travail(ByVal Sender As Object, ByVal e As ElapsedEventArgs)
-        Dim spso_xObtenirProchaineCommande As New Commandes.DataClasses.Parameters.spS_xObtenirProchaineCommande
-        spso_xObtenirProchaineCommande.ConnectionString = ConnectionString
-        Dim spSto_xObtenirProchaineCommande As New Commandes.DataClasses.StoredProcedures.spS_xObtenirProchaineCommande
-        spSto_xObtenirProchaineCommande.Execute(spso_xObtenirProchaineCommande)
-        ' The file is written before the status is changed, so if writing throws, the order stays
-        ' pending and is tried again on a later tick.
-        If IsNothing(spso_xObtenirProchaineCommande._Ven_GuidID) = False Then
-            CreationFichier(spso_xObtenirProchaineCommande._Ven_DatVente, spso_xObtenirProchaineCommande._Ven_GuidID, spso_xObtenirProchaineCommande._Ven_LngQuantite, spso_xObtenirProchaineCommande._Ven_StrNomClient, spso_xObtenirProchaineCommande._Ven_StrProduit)
-            Dim spSo_ChangerStatut As New Commandes.DataClasses.Parameters.spU_xChangerStatut
-            spSo_ChangerStatut.ConnectionString = ConnectionString
-            spSo_ChangerStatut._Ven_GuidID = spso_xObtenirProchaineCommande._Ven_GuidID
-            Dim spSto_ChangerStatut As New Commandes.DataClasses.StoredProcedures.spU_xChangerStatut
-            spSto_ChangerStatut.Execute(spSo_ChangerStatut)
-        End If
+        ' A tick that finds the one before still at work leaves the order to it.
+        If Not Threading.Monitor.TryEnter(MonTimer) Then Return
+        Try
+            Dim spso_xObtenirProchaineCommande As New Commandes.DataClasses.Parameters.spS_xObtenirProchaineCommande
+            spso_xObtenirProchaineCommande.ConnectionString = ConnectionString
+            Dim spSto_xObtenirProchaineCommande As New Commandes.DataClasses.StoredProcedures.spS_xObtenirProchaineCommande
+            spSto_xObtenirProchaineCommande.Execute(spso_xObtenirProchaineCommande)
+            ' The file is written before the status is changed, so if writing throws, the order stays
+            ' pending and is tried again on a later tick.
+            If IsNothing(spso_xObtenirProchaineCommande._Ven_GuidID) = False Then
+                CreationFichier(spso_xObtenirProchaineCommande._Ven_DatVente, spso_xObtenirProchaineCommande._Ven_GuidID, spso_xObtenirProchaineCommande._Ven_LngQuantite, spso_xObtenirProchaineCommande._Ven_StrNomClient, spso_xObtenirProchaineCommande._Ven_StrProduit)
+                Dim spSo_ChangerStatut As New Commandes.DataClasses.Parameters.spU_xChangerStatut
+                spSo_ChangerStatut.ConnectionString = ConnectionString
+                spSo_ChangerStatut._Ven_GuidID = spso_xObtenirProchaineCommande._Ven_GuidID
+                Dim spSto_ChangerStatut As New Commandes.DataClasses.StoredProcedures.spU_xChangerStatut
+                spSto_ChangerStatut.Execute(spSo_ChangerStatut)
+            End If
+        Finally
+            Threading.Monitor.Exit(MonTimer)
+        End Try
     End Sub
 
     ''' <summary>
@@ -95,8 +102,8 @@ Public Class CommandesXML
         Dim xWriter As XmlTextWriter = New XmlTextWriter(Path.Combine("D:\DEVDAYS 2002\Track03\Demos\Demo05\FichiersXML", nomFichier), Nothing)
         xWriter.Formatting = Formatting.Indented
         xWriter.WriteStartElement("Commande")
-        ' DateVente is turned into text using the current culture's date format.
-        xWriter.WriteElementString("DateVente", DateVente)
+        ' DateVente is written in the XML date format, whatever the culture.
+        xWriter.WriteElementString("DateVente", XmlConvert.ToString(DateVente, XmlDateTimeSerializationMode.RoundtripKind))
         xWriter.WriteElementString("Quantite", Quantite)
         xWriter.WriteElementString("Client", Client)
         xWriter.WriteElementString("Produit", Produit)
@@ -106,6 +113,7 @@ Public Class CommandesXML
 
     Protected Overrides Sub OnStop()
         MonTimer.AutoReset = False
+        MonTimer.Enabled = False
     End Sub
 
 End Class
