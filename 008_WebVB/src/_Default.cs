@@ -164,7 +164,7 @@ namespace WebVB
             // parse as a different day.
             System.IFormatProvider ofp = System.Threading.Thread.CurrentThread.CurrentCulture;
             // Any failure, whether bad number, bad date, connection or component error, lands in
-            // the empty catch, so the label keeps its previous text and the user sees no message.
+            // the catch, and the label shows its message in place of the previous date.
             try {
                 int wNum = int.Parse(txtNombreA.Text, ofp);
                 wDate = DateTime.Parse(txtDate.Text, ofp);
@@ -181,8 +181,8 @@ namespace WebVB
                 // used for parsing.
                 labDate.Text = wDate.ToString();
 
-            } catch (Exception) {
-                // ignore exceptions
+            } catch (Exception ex) {
+                labDate.Text = Server.HtmlEncode(ex.Message);
             }
 
         }

@@ -34,7 +34,7 @@ public class WebVBTests
 	}
 
 	[Fact]
-	public void GoShowsTheNewDateAndABadNumberKeepsIt()
+	public void GoShowsTheNewDateAndABadNumberShowsTheError()
 	{
 		using (WebClient Browser = new WebClient())
 		{
@@ -47,7 +47,8 @@ public class WebVBTests
 			Assert.Equal(new DateTime(2002, 3, 24), DateTime.Parse(Shown, CultureInfo.InvariantCulture));
 
 			Page = Go(Browser, Page, "", "2002-04-01");
-			Assert.Equal(Shown, LabDate(Page));
+			Assert.NotEqual(Shown, LabDate(Page));
+			Assert.NotEqual("", LabDate(Page));
 		}
 	}
 }
