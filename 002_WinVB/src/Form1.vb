@@ -16,7 +16,7 @@ Public Class Form1
         ' settings.
         Dim loc As System.IFormatProvider = CurrentThread.CurrentCulture
 
-        ' Any failure leaves labDate showing its previous text.
+        ' Any failure shows its message in labDate in place of the previous date.
         Try
             ' The server is this machine's own name, using Windows authentication.
             Dim Chaine_de_connexion As String = _
@@ -35,7 +35,8 @@ Public Class Form1
 
             labDate.Text = Nouvelle_date.ToString()
 
-        Catch
+        Catch ex As Exception
+            labDate.Text = ex.Message
         End Try
     End Sub
 
