@@ -2,7 +2,7 @@ using ClassesVB;
 
 namespace ClassesJS
 {
-	public class UneClasseEnJS : UneClasseEnVB // Classe issue d'une classe du projet ClassesVB. On sp√©cialise
+	public class UneClasseEnJS : UneClasseEnVB // Classe issue d'une classe du projet ClassesVB. On spécialise
 	{
 		#region   "   Constructeurs d'un objet UneClasseEnJS"
 
@@ -17,7 +17,7 @@ namespace ClassesJS
 
 		#endregion
 
-		#region   "   M√©thodes d'acc√®s"
+		#region   "   Méthodes d'accès"
 
 		/// <summary>
 		/// Overrides the base accessor, so callers typed as UneClasseEnVB read this address too.
