@@ -21,10 +21,6 @@ namespace WebVB
 
         private System.Web.UI.WebControls.TextBox _txtDate;
 
-        /// <summary>
-        /// The null checks in this setter have empty bodies, so assigning the text box has no side
-        /// effect beyond storing it.
-        /// </summary>
         protected virtual System.Web.UI.WebControls.TextBox txtNombreA
         {
             get
@@ -34,13 +30,7 @@ namespace WebVB
             [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
             set
             {
-                if ((this._txtNombreA != null))
-                {
-                }
                 this._txtNombreA = value;
-                if ((this._txtNombreA != null))
-                {
-                }
             }
         }
 
@@ -78,13 +68,7 @@ namespace WebVB
             [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
             set
             {
-                if ((this._txtDate != null))
-                {
-                }
                 this._txtDate = value;
-                if ((this._txtDate != null))
-                {
-                }
             }
         }
 
@@ -97,13 +81,7 @@ namespace WebVB
             [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
             set
             {
-                if ((this._labNombreA != null))
-                {
-                }
                 this._labNombreA = value;
-                if ((this._labNombreA != null))
-                {
-                }
             }
         }
 
@@ -116,13 +94,7 @@ namespace WebVB
             [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
             set
             {
-                if ((this._labDate != null))
-                {
-                }
                 this._labDate = value;
-                if ((this._labDate != null))
-                {
-                }
             }
         }
 
