@@ -368,7 +368,7 @@ namespace Commandes.DataClasses.StoredProcedures
 			System.Data.SqlClient.SqlConnection SqlConnection=null;
 			System.Data.SqlClient.SqlCommand SqlCommand=null;
 			bool Ret = false;
-			System.Xml.XmlReader XmlTextReader = null;
+			System.Xml.XmlReader XmlReader = null;
 			XML = "";
 
 			try
@@ -386,21 +386,21 @@ namespace Commandes.DataClasses.StoredProcedures
 
 				Parameters.errorSource = ErrorSourceEnum.Err4_QueryExecution;
 				// Read through XmlReader, since SqlClient need not return an XmlTextReader.
-				XmlTextReader = SqlCommand.ExecuteXmlReader();
+				XmlReader = SqlCommand.ExecuteXmlReader();
 
-				if(XmlTextReader!=null)
+				if(XmlReader!=null)
 				{
-					XmlTextReader.MoveToContent();
+					XmlReader.MoveToContent();
 					System.Text.StringBuilder Sb = new System.Text.StringBuilder();
 				
 					// ReadOuterXml moves past each element, so several top-level fragments are
 					// joined together. For example, <a/><b/> becomes "<a/><b/>".
-					while(!XmlTextReader.EOF)
-						Sb.Append(XmlTextReader.ReadOuterXml());
+					while(!XmlReader.EOF)
+						Sb.Append(XmlReader.ReadOuterXml());
 				
 					XML = Sb.ToString();
 					Sb = null;
-					XmlTextReader.Close();
+					XmlReader.Close();
 				}
 
 				// The reader has been closed at this point, so the return value is available.
@@ -421,8 +421,8 @@ namespace Commandes.DataClasses.StoredProcedures
 			finally
 			{
 				// The reader must be closed before the connection is closed.
-				if(XmlTextReader!=null && XmlTextReader.ReadState != System.Xml.ReadState.Closed) 
-					XmlTextReader.Close();
+				if(XmlReader!=null && XmlReader.ReadState != System.Xml.ReadState.Closed) 
+					XmlReader.Close();
 
 				if(SqlCommand!=null) SqlCommand.Dispose();
 
