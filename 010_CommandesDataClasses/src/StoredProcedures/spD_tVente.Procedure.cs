@@ -138,30 +138,30 @@ namespace Commandes.DataClasses.StoredProcedures
     {
       try
       {
-        SqlParameter returnValueParameter;
+        SqlParameter WorkParameter;
         
         // Receives the integer given by the procedure's RETURN statement. The initial DBNull is
         // replaced once the command has run.
-        returnValueParameter = new SqlParameter("@RETURN_VALUE", SqlDbType.Int, 4);
-        returnValueParameter.Direction = ParameterDirection.ReturnValue;
-        returnValueParameter.IsNullable = true;
-        returnValueParameter.Value = System.DBNull.Value;
-        SqlCommand.Parameters.Add(returnValueParameter);
-        returnValueParameter = new SqlParameter("@Ven_GuidID", SqlDbType.UniqueIdentifier, 16);
-        returnValueParameter.SourceColumn = "Ven_GuidID";
-        returnValueParameter.Direction = ParameterDirection.Input;
+        WorkParameter = new SqlParameter("@RETURN_VALUE", SqlDbType.Int, 4);
+        WorkParameter.Direction = ParameterDirection.ReturnValue;
+        WorkParameter.IsNullable = true;
+        WorkParameter.Value = System.DBNull.Value;
+        SqlCommand.Parameters.Add(WorkParameter);
+        WorkParameter = new SqlParameter("@Ven_GuidID", SqlDbType.UniqueIdentifier, 16);
+        WorkParameter.SourceColumn = "Ven_GuidID";
+        WorkParameter.Direction = ParameterDirection.Input;
         // A null identifier is sent as DBNull, so the procedure receives NULL instead of failing
         // on a missing argument.
         if (Parameters._Ven_GuidID != null)
         {
-          returnValueParameter.Value = Parameters._Ven_GuidID;
+          WorkParameter.Value = Parameters._Ven_GuidID;
         }
         else
         {
-          returnValueParameter.IsNullable = true;
-          returnValueParameter.Value = System.DBNull.Value;
+          WorkParameter.IsNullable = true;
+          WorkParameter.Value = System.DBNull.Value;
         }
-        SqlCommand.Parameters.Add(returnValueParameter);
+        SqlCommand.Parameters.Add(WorkParameter);
 
 				return true;
       }

@@ -137,15 +137,15 @@ namespace Commandes.DataClasses.StoredProcedures
     {
       try
       {
-        SqlParameter returnValueParameter;
+        SqlParameter WorkParameter;
         
         // Holds the integer from the procedure's RETURN statement. DBNull is replaced after
         // execution.
-        returnValueParameter = new SqlParameter("@RETURN_VALUE", SqlDbType.Int, 4);
-        returnValueParameter.Direction = ParameterDirection.ReturnValue;
-        returnValueParameter.IsNullable = true;
-        returnValueParameter.Value = System.DBNull.Value;
-        SqlCommand.Parameters.Add(returnValueParameter);
+        WorkParameter = new SqlParameter("@RETURN_VALUE", SqlDbType.Int, 4);
+        WorkParameter.Direction = ParameterDirection.ReturnValue;
+        WorkParameter.IsNullable = true;
+        WorkParameter.Value = System.DBNull.Value;
+        SqlCommand.Parameters.Add(WorkParameter);
 
 				return true;
       }

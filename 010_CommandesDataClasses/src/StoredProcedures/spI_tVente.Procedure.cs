@@ -138,98 +138,98 @@ namespace Commandes.DataClasses.StoredProcedures
     {
       try
       {
-        SqlParameter returnValueParameter;
+        SqlParameter WorkParameter;
         
         // Receives the integer from the procedure's RETURN statement. The initial DBNull is
         // replaced after execution.
-        returnValueParameter = new SqlParameter("@RETURN_VALUE", SqlDbType.Int, 4);
-        returnValueParameter.Direction = ParameterDirection.ReturnValue;
-        returnValueParameter.IsNullable = true;
-        returnValueParameter.Value = System.DBNull.Value;
-        SqlCommand.Parameters.Add(returnValueParameter);
-        returnValueParameter = new SqlParameter("@Ven_GuidID", SqlDbType.UniqueIdentifier, 16);
-        returnValueParameter.SourceColumn = "Ven_GuidID";
+        WorkParameter = new SqlParameter("@RETURN_VALUE", SqlDbType.Int, 4);
+        WorkParameter.Direction = ParameterDirection.ReturnValue;
+        WorkParameter.IsNullable = true;
+        WorkParameter.Value = System.DBNull.Value;
+        SqlCommand.Parameters.Add(WorkParameter);
+        WorkParameter = new SqlParameter("@Ven_GuidID", SqlDbType.UniqueIdentifier, 16);
+        WorkParameter.SourceColumn = "Ven_GuidID";
         // InputOutput, so the procedure can both read and assign the identifier.
         // RetrieveParameters copies the new value back onto Parameters.
-        returnValueParameter.Direction = ParameterDirection.InputOutput;
+        WorkParameter.Direction = ParameterDirection.InputOutput;
         if (Parameters._Ven_GuidID != null)
         {
-          returnValueParameter.Value = Parameters._Ven_GuidID;
+          WorkParameter.Value = Parameters._Ven_GuidID;
         }
         else
         {
-          returnValueParameter.IsNullable = true;
-          returnValueParameter.Value = System.DBNull.Value;
+          WorkParameter.IsNullable = true;
+          WorkParameter.Value = System.DBNull.Value;
         }
-        SqlCommand.Parameters.Add(returnValueParameter);
+        SqlCommand.Parameters.Add(WorkParameter);
         // Strings longer than 255 characters are cut to this size when sent.
-        returnValueParameter = new SqlParameter("@Ven_StrNomClient", SqlDbType.VarChar, 255);
-        returnValueParameter.SourceColumn = "Ven_StrNomClient";
-        returnValueParameter.Direction = ParameterDirection.Input;
+        WorkParameter = new SqlParameter("@Ven_StrNomClient", SqlDbType.VarChar, 255);
+        WorkParameter.SourceColumn = "Ven_StrNomClient";
+        WorkParameter.Direction = ParameterDirection.Input;
         if (Parameters._Ven_StrNomClient != null)
         {
-          returnValueParameter.Value = Parameters._Ven_StrNomClient;
+          WorkParameter.Value = Parameters._Ven_StrNomClient;
         }
         else
         {
-          returnValueParameter.IsNullable = true;
-          returnValueParameter.Value = System.DBNull.Value;
+          WorkParameter.IsNullable = true;
+          WorkParameter.Value = System.DBNull.Value;
         }
-        SqlCommand.Parameters.Add(returnValueParameter);
+        SqlCommand.Parameters.Add(WorkParameter);
         // Maps to SQL datetime. Values before 1753 fail when the command runs.
-        returnValueParameter = new SqlParameter("@Ven_DatVente", SqlDbType.DateTime, 16);
-        returnValueParameter.SourceColumn = "Ven_DatVente";
-        returnValueParameter.Direction = ParameterDirection.Input;
+        WorkParameter = new SqlParameter("@Ven_DatVente", SqlDbType.DateTime, 16);
+        WorkParameter.SourceColumn = "Ven_DatVente";
+        WorkParameter.Direction = ParameterDirection.Input;
         if (Parameters._Ven_DatVente != null)
         {
-          returnValueParameter.Value = Parameters._Ven_DatVente;
+          WorkParameter.Value = Parameters._Ven_DatVente;
         }
         else
         {
-          returnValueParameter.IsNullable = true;
-          returnValueParameter.Value = System.DBNull.Value;
+          WorkParameter.IsNullable = true;
+          WorkParameter.Value = System.DBNull.Value;
         }
-        SqlCommand.Parameters.Add(returnValueParameter);
-        returnValueParameter = new SqlParameter("@Ven_StrProduit", SqlDbType.VarChar, 255);
-        returnValueParameter.SourceColumn = "Ven_StrProduit";
-        returnValueParameter.Direction = ParameterDirection.Input;
+        SqlCommand.Parameters.Add(WorkParameter);
+        WorkParameter = new SqlParameter("@Ven_StrProduit", SqlDbType.VarChar, 255);
+        WorkParameter.SourceColumn = "Ven_StrProduit";
+        WorkParameter.Direction = ParameterDirection.Input;
         if (Parameters._Ven_StrProduit != null)
         {
-          returnValueParameter.Value = Parameters._Ven_StrProduit;
+          WorkParameter.Value = Parameters._Ven_StrProduit;
         }
         else
         {
-          returnValueParameter.IsNullable = true;
-          returnValueParameter.Value = System.DBNull.Value;
+          WorkParameter.IsNullable = true;
+          WorkParameter.Value = System.DBNull.Value;
         }
-        SqlCommand.Parameters.Add(returnValueParameter);
+        SqlCommand.Parameters.Add(WorkParameter);
         // A 32-bit int, so a value outside its range fails when the command runs.
-        returnValueParameter = new SqlParameter("@Ven_LngQuantite", SqlDbType.Int, 4);
-        returnValueParameter.SourceColumn = "Ven_LngQuantite";
-        returnValueParameter.Direction = ParameterDirection.Input;
+        WorkParameter = new SqlParameter("@Ven_LngQuantite", SqlDbType.Int, 4);
+        WorkParameter.SourceColumn = "Ven_LngQuantite";
+        WorkParameter.Direction = ParameterDirection.Input;
         if (Parameters._Ven_LngQuantite != null)
         {
-          returnValueParameter.Value = Parameters._Ven_LngQuantite;
+          WorkParameter.Value = Parameters._Ven_LngQuantite;
         }
         else
         {
-          returnValueParameter.IsNullable = true;
-          returnValueParameter.Value = System.DBNull.Value;
+          WorkParameter.IsNullable = true;
+          WorkParameter.Value = System.DBNull.Value;
         }
-        SqlCommand.Parameters.Add(returnValueParameter);
-        returnValueParameter = new SqlParameter("@Ven_LngStatus", SqlDbType.Int, 4);
-        returnValueParameter.SourceColumn = "Ven_LngStatus";
-        returnValueParameter.Direction = ParameterDirection.Input;
+        SqlCommand.Parameters.Add(WorkParameter);
+        WorkParameter = new SqlParameter("@Ven_LngStatus", SqlDbType.Int, 4);
+        WorkParameter.SourceColumn = "Ven_LngStatus";
+        WorkParameter.Direction = ParameterDirection.Input;
         if (Parameters._Ven_LngStatus != null)
         {
-          returnValueParameter.Value = Parameters._Ven_LngStatus;
+          WorkParameter.Value = Parameters._Ven_LngStatus;
         }
         else
         {
-          returnValueParameter.IsNullable = true;
-          returnValueParameter.Value = System.DBNull.Value;
+          WorkParameter.IsNullable = true;
+          WorkParameter.Value = System.DBNull.Value;
         }
-        SqlCommand.Parameters.Add(returnValueParameter);
+        SqlCommand.Parameters.Add(WorkParameter);
 
 				return true;
       }
